@@ -376,7 +376,7 @@ Module ToolBase
         'will be released 2 times (once by the IDE and once by the macros itself) which will cause 
         'sometimes a crash of VBA! Therefore the IPFPreferences in Dialogtracing (and maybe everywhere
         'you create such a object, do not forget to release the references.
-        If this IsNot Nothing Then
+        If this IsNot Nothing AndAlso Marshal.IsComObject(this) Then
             ' Decrements the runtime callable wrapper's reference count; the caller must not use
             ' the object afterwards.
             System.Runtime.InteropServices.Marshal.ReleaseComObject(this)

@@ -97,7 +97,7 @@ Friend Class ToolBehavior_GenSymbList
                             ReturnValue = BehaviorHandler.StateResult.Continue
                         End If
                     End If
-                ElseIf VALRETIATool.ToolOptions.GlobalConfig.DataSourceForGeneralData = ToolGlobalPreferences.GeneralDataSource.Manual Then
+                ElseIf VALRETIATool.ToolOptions.GlobalConfig.DataSourceForGeneralData = ToolGlobalPreferences.GeneralDataSource.Interactive Then
                     _AskUser = True
                     _Placeholders = VALRETIATool.ToolOptions.GlobalConfig.ListPlaceholderDefinitions
                     SwitchToStep = 2

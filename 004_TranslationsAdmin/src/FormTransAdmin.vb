@@ -227,12 +227,12 @@ Public Class FormTransAdmin
             TranslationList.AllColumns.Item(0).IsEditable = False
 
             TranslationList.AllColumns.Item(1).Text = Translations.Language(PrimLang)
-            TranslationList.AllColumns.Item(1).ToolTipText = Translations.Translation(PrimLang)
+            TranslationList.AllColumns.Item(1).ToolTipText = Translations.LongLanguage(PrimLang)
             ' Only the secondary-language column can be edited; the primary text changes through
             ' MenuEditKey.
             TranslationList.AllColumns.Item(1).IsEditable = False
             TranslationList.AllColumns.Item(2).Text = Translations.Language(SecLang)
-            TranslationList.AllColumns.Item(2).ToolTipText = Translations.Translation(SecLang)
+            TranslationList.AllColumns.Item(2).ToolTipText = Translations.LongLanguage(SecLang)
             ' "Edit" is the key the designer gives the first SmallImageList image.
             TranslationList.AllColumns.Item(2).HeaderImageKey = "Edit"
             If EnableEdit = True Then
@@ -326,7 +326,7 @@ Public Class FormTransAdmin
         SecLang = CboLang.SelectedItem.Index
         TranslationList.DataSource = Translations.GetTranslationList(PrimLang, SecLang, DirectCast(CboCategory.SelectedItem, LangTranslationsEdit.CategoryTranslated).CatName)
         TranslationList.AllColumns.Item(2).Text = Translations.Language(SecLang)
-        TranslationList.AllColumns.Item(2).ToolTipText = Translations.Translation(SecLang)
+        TranslationList.AllColumns.Item(2).ToolTipText = Translations.LongLanguage(SecLang)
         ' The primary language can neither be deleted nor have single keys removed from it.
         MenuDeleteLang.Enabled = Not SecLang = PrimLang
         MenuDeleteKeyLang.Enabled = MenuDeleteLang.Enabled
@@ -573,7 +573,7 @@ Public Class FormTransAdmin
         CultureSource = "OS: " & CultureToolWindows & ", HKEY_CURRENT_USER: " & CultureToolUser
 
         Dim clsid As New Guid("42E042A6-18A0-11D5-BBB2-00C04F79BEA5")
-        SeInstallData = DirectCast(Activator.CreateInstance(Type.GetTypeFromCLSID(clsid)), SolidEdgeInstallData_VALRETIA.SEInstallData)
+        SeInstallData = CreateObject("SolidEdge.InstallData")
         If Not (SeInstallData Is Nothing) Then
             SE_Version = SeInstallData.GetMajorVersion.ToString
 
@@ -586,7 +586,7 @@ Public Class FormTransAdmin
                 CultureSource = CultureSource & ", SE: " & CultureSEUI
             End If
             ' Releases the COM object at once instead of waiting for garbage collection.
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(SeInstallData)
+            If System.Runtime.InteropServices.Marshal.IsComObject(SeInstallData) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(SeInstallData)
         End If
         ' Precedence is the stored user culture, then the SE UI language, then the OS UI culture.
         ' When nothing is stored, the winner is written to HKEY_CURRENT_USER so later starts read

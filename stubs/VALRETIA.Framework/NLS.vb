@@ -75,7 +75,7 @@ Namespace VALRETIA.Framework.Text
         End Function
 
         ''' <summary>The same, with the arguments in an array.</summary>
-        Public Function GetNLString(key As String, ByRef rc As Integer, args() As String) As String
+        Public Function GetNLString(key As String, ByRef rc As Integer, ParamArray args() As String) As String
             Dim text As String = Nothing
             If Not _Texts.TryGetValue(key, text) Then
                 rc = RC_KEY_NOT_FOUND
