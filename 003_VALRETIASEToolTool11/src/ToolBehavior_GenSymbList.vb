@@ -33,7 +33,7 @@ Friend Class ToolBehavior_GenSymbList
     Friend Overrides Function InitStep(ByVal SController As BehaviorHandler) As BehaviorHandler.StateResult
         SController.UserPrompt = ""
         If SController.CmdDefinition.DoDialog Then
-            SController.Parent.Dialogs.Add(New SurfaceDialog)
+            SController.Parent.Dialogs.Add(Activator.CreateInstance(SController.CmdDefinition.DialogTypes(0)))
         End If
         Dim ReturnValue As BehaviorHandler.StateResult
         ' Only draft documents are accepted. Any other document type ends the init with Error.
@@ -113,7 +113,7 @@ Friend Class ToolBehavior_GenSymbList
                         ' A cancelled dialog draws nothing. Either way the command ends with Abort
                         ' below.
                         If SController.Parent.ActiveDialog.DialogResult = DialogResult.OK Then
-                            _DefaultSymbol = CType(SController.Parent.ActiveDialog, SurfaceDialog).Symbol
+                            _DefaultSymbol = DialogSymbol(SController.Parent.ActiveDialog)
                             ModuleDrawSymbols.DrawSymbolsOnActiveSheet(_SEDraftDoc, _DefaultSymbol, _Placeholders)
                         End If
                     Else
@@ -141,6 +141,15 @@ Friend Class ToolBehavior_GenSymbList
     Friend Overrides Function MouseClickFunction(ByVal SController As BehaviorHandler, ByVal sButton As Short, ByVal sShift As Short, ByVal dX As Double, ByVal dY As Double, ByVal dZ As Double, ByVal lKeyPointType As Integer, ByVal pGraphicDispatch As Object) As BehaviorHandler.StateResult
         Dim ReturnValue As BehaviorHandler.StateResult = BehaviorHandler.StateResult.Continue
         Return ReturnValue
+    End Function
+
+    ''' <summary>
+    ''' The symbol chosen in the dialog. The steps name SurfaceDialog only here and through the
+    ''' command's DialogTypes, so that a runtime without its WPF host types still runs them when the
+    ''' command has no dialog.
+    ''' </summary>
+    Private Shared Function DialogSymbol(ByVal Dialog As System.Windows.Forms.Form) As SurfFinishSymb
+        Return CType(Dialog, SurfaceDialog).Symbol
     End Function
 
     Friend Enum CommandStepStates As Integer

@@ -1,4 +1,3 @@
-Imports Microsoft.Win32
 Imports VALRETIA.Framework.Text
 
 ''' <summary>
@@ -12,13 +11,13 @@ Public Module VALRETIATool
     Friend MyCommands As ToolCommands
 
     ''' <summary>
-    ''' Called by the host with its application and the culture that the tool info settled on. The
-    ''' global preferences are looked for in the folder that the tools' registry key names.
+    ''' Called by the host with its application, the culture that the tool info settled on and the
+    ''' folder of the global preferences ("" for none).
     ''' </summary>
-    Public Sub StartTool(ByVal Appl As SolidEdgeFramework_VALRETIA.Application, ByVal Language As String)
+    Public Sub StartTool(ByVal Appl As SolidEdgeFramework_VALRETIA.Application, ByVal Language As String, ByVal GlobalPath As String)
         SEApplication = Appl
         ToolNls = New NLS(MY_SHORT_NAME, Language, GetLanguageSource(My.Application.Info.DirectoryPath))
-        ToolOptions = New MyProgramOptions(CStr(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\VALRETIA\SE Tools\Version " & MY_SE_VERSION_STR, "GlobalPreferencesPath", "")))
+        ToolOptions = New MyProgramOptions(GlobalPath)
         MyCommands = New ToolCommands
     End Sub
 End Module

@@ -3,8 +3,8 @@
 ' dialog calls them: draw, refresh, delete, each followed by the table read back from the sheet.
 ' Arguments change the settings: a corner (TopLeft, TopRight, BottomLeft, BottomRight), a table
 ' form (Tolerances, Limits, TolerancesLimits, ToleranceUpperLower, UpperLower), a filter
-' (OnlyTolerances, OnlyClasses, TolerancesAndClasses), "desc", "auto", "headerbottom", or a
-' second language (de-DE).
+' (OnlyTolerances, OnlyClasses, TolerancesAndClasses), "desc", "auto", "headerbottom", a second
+' language (de-DE), or "all:" and a list of them (all:de-DE,fr-FR).
 Imports System.IO
 
 Module Program
@@ -35,7 +35,7 @@ Module Program
             Install.AddGlobalOption(New TolTablePreferences With {.FilePrefsVersion = 1})
             Install.InitializeGlobal(True)
         End If
-        Console.WriteLine("Start: " & LanreBex.VALRETIATool.StartTool(App, "en-US", GlobalPath) & "(no preference error)")
+        Console.WriteLine("Start, preference error: """ & LanreBex.VALRETIATool.StartTool(App, "en-US", GlobalPath) & """")
 
         ' The dialog's part
         TolTabelle.InitObjects()
@@ -47,7 +47,12 @@ Module Program
                 Case "auto" : Props.AutoAlignWPF = True
                 Case "headerbottom" : Props.ColumnHeaderAtBottomWPF = True
                 Case Else
-                    If [Enum].IsDefined(GetType(TolTablePreferences.TablePosition), Arg) Then
+                    If Arg.StartsWith("all:") Then
+                        ' Second header line in all the languages listed after "all:".
+                        Props.TablePreferences.DoMultiLanguage = True
+                        Props.TablePreferences.SecondaryLanguages = Arg.Substring(4)
+                        Props.SecondLanguageWPF = "all"
+                    ElseIf [Enum].IsDefined(GetType(TolTablePreferences.TablePosition), Arg) Then
                         Props.SelectPosWPF = [Enum].Parse(GetType(TolTablePreferences.TablePosition), Arg)
                     ElseIf [Enum].IsDefined(GetType(TolTablePreferences.TableForm), Arg) Then
                         Props.TabellenFormWPF = [Enum].Parse(GetType(TolTablePreferences.TableForm), Arg)

@@ -19,14 +19,18 @@ Module Program
         Dim Info As New VALRETIAToolInfo
         Info.SetLanguage("en-US")
         Console.WriteLine(Info.GetToolShortName & ": " & Info.GetToolName & " - " & Info.GetToolDescription)
-        StartTool(App, Info.GetLanguage)
+        StartTool(App, Info.GetLanguage, "")
         For Each Cmd As CommandDefinition In MyCommands.CommandDefinitions
             Console.WriteLine("Command " & Cmd.CommandID & ": " & Cmd.CommandText & " (" & Cmd.CommandToolTip & "), activation " & MyCommands.GetActivation(Cmd.CommandID, App))
         Next
 
         Console.WriteLine("Starting command 0 ...")
-        MyCommands.StartCommand(0)
-        Console.WriteLine("Status bar: " & App.StatusBar)
+        Try
+            MyCommands.StartCommand(0)
+        Catch ex As Exception
+            ' Without a display the tool's message box about SurfaceDialog can't open either.
+            Console.WriteLine("Command 0 stopped at SurfaceDialog (WPF): " & ex.GetBaseException.Message)
+        End Try
     End Sub
 
     ''' <summary>A surface finish symbol on a leader point; SymbolType 7 (no display) with one letter is a placeholder.</summary>

@@ -2,7 +2,7 @@
 ' A WinForms ListView that shows a list of objects: one row per object, one column per OLVColumn
 ' showing the property named by its AspectName. Cells of editable columns are edited in place with
 ' a text box; the new value is written to the object and CellEditFinished is raised.
-' Only the members that TranslationsAdmin uses.
+' Only the members that the translation editor uses.
 Imports System.ComponentModel
 Imports System.Drawing
 Imports System.Reflection

@@ -110,8 +110,10 @@ Namespace VALRETIA.Framework.Config
 
         Private Shared Function SerializerFor(ByVal p As PropertyInfo) As XmlSerializer
             Dim key As String = p.PropertyType.AssemblyQualifiedName & "|" & p.Name
-            If Not _Serializers.ContainsKey(key) Then _Serializers(key) = New XmlSerializer(p.PropertyType, New XmlRootAttribute(p.Name))
-            Return _Serializers(key)
+            SyncLock _Serializers
+                If Not _Serializers.ContainsKey(key) Then _Serializers(key) = New XmlSerializer(p.PropertyType, New XmlRootAttribute(p.Name))
+                Return _Serializers(key)
+            End SyncLock
         End Function
 
         Private Shared Function WriteFile(ByVal FileName As String, ByVal Options As List(Of Object)) As String

@@ -207,7 +207,6 @@ Namespace VALRETIA.SolidEdge.Basic
                 X += Column.Width
             Next
             AddLine(ThisSheet, Items, Left, Y - HeaderBlockHeight(), Left + Width, Y - HeaderBlockHeight())
-            AddLine(ThisSheet, Items, Left, Y, Left + Width, Y)
             ' Rows
             Y = If(HeaderDisplay = HeaderDisplayType.HeaderTop, Top - HeaderBlockHeight(), Top)
             For Each Row As RowInfo In Body
@@ -227,9 +226,8 @@ Namespace VALRETIA.SolidEdge.Basic
                 Y -= Row.Height
                 AddLine(ThisSheet, Items, Left, Y, Left + Width, Y)
             Next
-            ' Frame and column lines
+            ' Top edge (each band drew its lower edge) and column lines
             AddLine(ThisSheet, Items, Left, Top, Left + Width, Top)
-            AddLine(ThisSheet, Items, Left, Top - TotalHeight, Left + Width, Top - TotalHeight)
             X = Left
             AddLine(ThisSheet, Items, X, Top, X, Top - TotalHeight)
             For Each Column As HeaderInfo In Columns
@@ -275,14 +273,14 @@ Namespace VALRETIA.SolidEdge.Basic
         End Function
 
         ''' <summary>
-        ''' Second header line in all SecondaryLanguageList languages, joined by " / ": each header's
+        ''' Second header line in all SecondaryLanguageList languages, joined by " / ": each shown header's
         ''' key is looked up in the language file of each language, of the application whose file
         ''' for PrimaryLanguage gives the header's text (Languages folder beside the program).
         ''' </summary>
         Private Function TranslateHeaders() As String
             Dim Missing As New List(Of String)
             Dim LangPath As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Languages")
-            For Each Header As HeaderInfo In _Headers
+            For Each Header As HeaderInfo In _Headers.Where(Function(h) h.Show)
                 Dim AppName As String = FindApplication(LangPath, Header)
                 Dim Texts As New List(Of String)
                 For Each Lang As String In SecondaryLanguageList

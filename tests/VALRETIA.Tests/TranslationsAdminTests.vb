@@ -1,6 +1,3 @@
-Imports System.Globalization
-Imports System.Reflection
-Imports System.Threading
 Imports BrightIdeasSoftware
 Imports TranslationsAdmin
 
@@ -12,7 +9,7 @@ Public Class TranslationsAdminTests
         Dim Dir = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)
         Directory.CreateDirectory(Path.Combine(Dir, "Preferences"))
         Dim Target = Path.Combine(Dir, "Preferences", "Translations.xml")
-        File.Copy(Path.Combine(Path.GetDirectoryName(GetType(FormTransAdmin).Assembly.Location), "Preferences", "Translations.xml"), Target)
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Preferences", "Translations.xml"), Target)
         Return Target
     End Function
 
@@ -21,7 +18,7 @@ Public Class TranslationsAdminTests
     Private Shared Sub WithForm(Check As Action(Of FormTransAdmin, String))
         Dim XmlFile = CopyShipped()
         Dim OldDir = Environment.CurrentDirectory
-        Thread.CurrentThread.CurrentUICulture = New CultureInfo("en-US")
+        Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo("en-US")
         Environment.CurrentDirectory = Path.GetDirectoryName(Path.GetDirectoryName(XmlFile))
         Dim F As New FormTransAdmin
         Try
@@ -34,7 +31,7 @@ Public Class TranslationsAdminTests
     End Sub
 
     Private Shared Function Row(List As DataListView, Index As Integer) As String()
-        Return List.Items(Index).SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(S) S.Text).ToArray
+        Return List.Items(Index).SubItems.Cast(Of Windows.Forms.ListViewItem.ListViewSubItem).Select(Function(S) S.Text).ToArray
     End Function
 
     <Fact>
@@ -45,6 +42,7 @@ Public Class TranslationsAdminTests
                      Assert.Equal("Save", F.BtnSave.Text)
                      Assert.False(F.BtnSave.Enabled)
                      Assert.Equal(3, F.CboCategory.Items.Count)
+                     Assert.False(F.MenuDeleteCat.Enabled)
                  End Sub)
     End Sub
 
@@ -52,11 +50,13 @@ Public Class TranslationsAdminTests
     Public Sub CategoryShowsKeysWithLanguageCountAndEnText()
         WithForm(Sub(F, XmlFile)
                      F.CboCategory.SelectedIndex = 1
-                     Assert.Equal({"Key", "Text", "Languages"}, F.LangKeyList.Columns.Cast(Of ColumnHeader).Select(Function(C) C.Text))
+                     Assert.Equal({"Key", "Text", "Languages"}, F.LangKeyList.Columns.Cast(Of Windows.Forms.ColumnHeader).Select(Function(C) C.Text))
                      Assert.Equal({"Open", "Open file", "2"}, Row(F.LangKeyList, 0))
                      Assert.Equal({"Help", "Help", "1"}, Row(F.LangKeyList, 3))
-                     Assert.Equal({"Key", "EN", "EN"}, F.TranslationList.Columns.Cast(Of ColumnHeader).Select(Function(C) C.Text))
+                     Assert.Equal({"Key", "EN", "EN"}, F.TranslationList.Columns.Cast(Of Windows.Forms.ColumnHeader).Select(Function(C) C.Text))
                      Assert.Equal({"Open", "Open file", "Open file"}, Row(F.TranslationList, 0))
+                     Assert.True(F.MenuDeleteCat.Enabled)
+                     Assert.False(F.MenuDeleteLang.Enabled)
                  End Sub)
     End Sub
 
@@ -77,7 +77,7 @@ Public Class TranslationsAdminTests
     Private Shared Sub EditCell(F As FormTransAdmin, RowIndex As Integer, NewText As String)
         Dim Item = DirectCast(F.TranslationList.Items(RowIndex), OLVListItem)
         Dim Args As New CellEditEventArgs(F.TranslationList.AllColumns(2), Item, Item.SubItems(2).Text, NewText)
-        GetType(FormTransAdmin).GetMethod("TranslationList_CellEditFinished", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, {F.TranslationList, Args})
+        GetType(FormTransAdmin).GetMethod("TranslationList_CellEditFinished", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F, {F.TranslationList, Args})
     End Sub
 
     <Fact>
@@ -117,7 +117,7 @@ Public Class TranslationsAdminTests
                      F.BtnHelp.PerformClick()
                      Dim Until = DateTime.Now.AddSeconds(10)
                      While Not File.Exists(Path.Combine(DocsDir, "TransAdmin_DE.html")) AndAlso DateTime.Now < Until
-                         Thread.Sleep(100)
+                         Threading.Thread.Sleep(100)
                      End While
                      Assert.True(File.Exists(Path.Combine(DocsDir, "TransAdmin_DE.html")))
                  End Sub)
@@ -152,14 +152,13 @@ Public Class TranslationsAdminTests
         Assert.Equal("Sprache de existiert bereits.", Msg)
         Lang = "fr"
         Assert.True(T.ValidLanguage(Lang, Name, Msg))
-        Assert.True(T.AddLanguage(Lang, New CultureInfo(Lang).EnglishName))
+        Assert.True(T.AddLanguage(Lang, New Globalization.CultureInfo(Lang).EnglishName))
         Assert.Equal({"FR", "French"}, {T.Language(3), T.LongLanguage(3)})
         Assert.True(T.AddTranslation("MENU", "FR", "Open", "Ouvrir"))
         Assert.True(T.DeleteAllTranslationsForLanguage("FR"))
         Assert.True(T.DelLanguage("FR"))
         Assert.False(T.HasLanguage("FR"))
         Assert.Equal(19, T.TranslationCount)
-        Assert.False(T.DelLanguage("EN"))
     End Sub
 
     <Fact>

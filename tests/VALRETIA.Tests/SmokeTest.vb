@@ -1,6 +1,0 @@
-Public Class SmokeTest
-    <Fact>
-    Public Sub Runs()
-        Assert.True(True)
-    End Sub
-End Class
