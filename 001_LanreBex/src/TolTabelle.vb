@@ -756,7 +756,8 @@ Module TolTabelle
         For TmpIndex = 1 To DimCount
 
             ThisDim = ThisDims.Item(TmpIndex)
-            ' Read mode 0 is used for the entry added to the list.
+            ' Read mode 0 gives the entry added to the list; a fit's shaft class follows as a second
+            ' entry read with mode 1.
             Dim TmpSEDimTolInfo As New SEDimTolInfoEx(ThisDim, True, CType(0, SEDimTolInfo.ToleranceClassReadMode))
 
             Select Case DimFilter
@@ -768,6 +769,7 @@ Module TolTabelle
                         If Not TmpSEDimTolInfo Is Nothing Then
                             If TmpSEDimTolInfo.HasHoleShaftClass Then
                                 TmpSEDimTolInfo = New SEDimTolInfoEx(ThisDim, True, CType(1, SEDimTolInfo.ToleranceClassReadMode))
+                                ReturnList.Add(TmpSEDimTolInfo)
                             End If
                         End If
 
@@ -782,6 +784,7 @@ Module TolTabelle
                         If Not TmpSEDimTolInfo Is Nothing Then
                             If TmpSEDimTolInfo.HasHoleShaftClass Then
                                 TmpSEDimTolInfo = New SEDimTolInfoEx(ThisDim, True, CType(1, SEDimTolInfo.ToleranceClassReadMode))
+                                ReturnList.Add(TmpSEDimTolInfo)
                             End If
                         End If
 

@@ -149,25 +149,6 @@ Public Class ClsTabTests
         Assert.Equal("0.5", TolTabelle.FormatLength(0.5))
     End Sub
 
-    ' Runs Action and closes the message boxes it shows, returning how many there were.
-    Private Shared Function ClosingMessageBoxes(ByVal Action As Action) As Integer
-        Dim Closed As Integer = 0
-        Dim Closer As New System.Windows.Forms.Timer With {.Interval = 100}
-        AddHandler Closer.Tick, Sub()
-                                    For Each F As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList
-                                        F.Close()
-                                        Closed += 1
-                                    Next
-                                End Sub
-        Closer.Start()
-        Try
-            Action()
-        Finally
-            Closer.Dispose()
-        End Try
-        Return Closed
-    End Function
-
     <Fact>
     Public Sub OptionsUpgradeVersion0WithBackupAndSaveUserChanges()
         Dim OldDir As String = Path.Combine(Path.GetTempPath, "ClsTabTests0")
@@ -235,9 +216,10 @@ Public Class ClsTabTests
 
     <Theory>
     <InlineData(Prefs.DimFilterConstants.OnlyTolerances, "25.00")>
-    <InlineData(Prefs.DimFilterConstants.OnlyClasses, "12.00,40.00")>
-    <InlineData(Prefs.DimFilterConstants.TolerancesAndClasses, "12.00,25.00,40.00")>
+    <InlineData(Prefs.DimFilterConstants.OnlyClasses, "12.00,40.00,50.00,50.00")>
+    <InlineData(Prefs.DimFilterConstants.TolerancesAndClasses, "12.00,25.00,40.00,50.00,50.00")>
     Public Sub FilterChoosesTheDimensions(ByVal Filter As Prefs.DimFilterConstants, ByVal Expected As String)
+        AddDim(0.05, DimDispTypeConstants.igDimDisplayTypeClassfit, "H7", "g6")
         Draw(Sub(p) p.FilterWPF = Filter)
         Assert.Equal(Expected, Values)
     End Sub

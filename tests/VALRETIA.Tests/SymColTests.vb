@@ -200,22 +200,6 @@ Public Class SymColTests
         Assert.Equal({321, 45}, {Again.PrivateConfig.Form1Left, Again.PrivateConfig.Form1Top})
     End Sub
 
-    ''' <summary>Runs Action and closes each message box that it shows; returns how many it showed.</summary>
-    Private Shared Function ClosingMessageBoxes(ByVal Action As Action) As Integer
-        Dim Closed As Integer = 0
-        Using Timer As New System.Windows.Forms.Timer With {.Interval = 200}
-            AddHandler Timer.Tick, Sub()
-                                       For Each Box As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList
-                                           Box.Close()
-                                           Closed += 1
-                                       Next
-                                   End Sub
-            Timer.Start()
-            Action()
-        End Using
-        Return Closed
-    End Function
-
     <Fact>
     Public Sub UnknownLanguageFallsBackToDefault()
         Dim Info As New VALRETIAToolInfo
