@@ -1,5 +1,3 @@
-Imports System.ComponentModel
-
 ''' <summary>
 ''' Base of the dialog models: tells the bound dialog which property changed.
 ''' </summary>

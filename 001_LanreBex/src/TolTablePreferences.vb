@@ -1,7 +1,3 @@
-Imports System.ComponentModel
-Imports System.IO
-Imports System.Xml.Serialization
-
 ''' <summary>
 ''' Settings of the tolerance table: global preferences of the tool, and the copy of them kept on a
 ''' sheet (attribute set "PBUSETools", attribute "TolTableAttr"). Lengths are in metres.

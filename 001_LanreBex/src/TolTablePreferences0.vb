@@ -1,6 +1,3 @@
-Imports System.ComponentModel
-Imports System.Xml.Serialization
-
 ''' <summary>
 ''' Preferences of version 0, read only to upgrade them (TolTablePreferences.UpgradeFromPreviousVersion).
 ''' Version 0 kept one offset from the sheet edges for every corner and a single second language.

@@ -1,6 +1,3 @@
-Imports System.ComponentModel
-Imports System.Xml.Serialization
-
 ''' <summary>
 ''' Per-user preferences of the tool: the dialog position.
 ''' </summary>

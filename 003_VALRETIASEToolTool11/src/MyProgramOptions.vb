@@ -1,5 +1,3 @@
-Imports System.IO
-Imports System.Xml.Serialization
 Imports VALRETIA.Framework.Config
 
 ''' <summary>

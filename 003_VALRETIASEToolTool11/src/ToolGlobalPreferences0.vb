@@ -1,6 +1,3 @@
-Imports System.Xml.Serialization
-Imports System.Runtime.CompilerServices
-
 ''' <summary>
 ''' The global preferences of version 0, read only to upgrade them (ToolGlobalPreferences.
 ''' UpgradeFromPreviousVersion). They had one start position per paper size in fields of their own:

@@ -5,7 +5,6 @@
 ' form (Tolerances, Limits, TolerancesLimits, ToleranceUpperLower, UpperLower), a filter
 ' (OnlyTolerances, OnlyClasses, TolerancesAndClasses), "desc", "auto", "headerbottom", a second
 ' language (de-DE), or "all:" and a list of them (all:de-DE,fr-FR).
-Imports System.IO
 
 Module Program
 

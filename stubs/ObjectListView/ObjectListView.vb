@@ -3,10 +3,6 @@
 ' showing the property named by its AspectName. Cells of editable columns are edited in place with
 ' a text box; the new value is written to the object and CellEditFinished is raised.
 ' Only the members that the translation editor uses.
-Imports System.ComponentModel
-Imports System.Drawing
-Imports System.Reflection
-Imports System.Windows.Forms
 
 Namespace BrightIdeasSoftware
 

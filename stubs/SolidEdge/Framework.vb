@@ -1,7 +1,6 @@
 ' Stand-in for the Solid Edge host (framework part): a plain in-memory application, its documents,
 ' properties, attribute sets, units, highlight sets and commands. Not a CAD system. All lengths are
 ' in metres, as the host keeps them.
-Imports System.Globalization
 Imports SolidEdgeConstants_VALRETIA
 
 Namespace SolidEdgeFramework_VALRETIA

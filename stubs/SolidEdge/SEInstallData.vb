@@ -1,8 +1,6 @@
 ' Stand-in for the Solid Edge host's install data (SolidEdgeInstallData.SEInstallData), which is
 ' installed with the host and can't be had here. It answers for this machine: the installed host
 ' is the stand-in Application, and its UI language is the user's UI culture.
-Imports System.Globalization
-Imports System.Runtime.InteropServices
 
 Namespace SolidEdgeInstallData_VALRETIA
 

@@ -5,7 +5,6 @@
 ' in LangFilePath. Each line is Key=Text; blank lines and lines starting with # or ; are
 ' skipped. In a text, {0}, {1}, ... are replaced by the arguments of GetNLString, and \n
 ' stands for a line break.
-Imports System.IO
 
 Namespace VALRETIA.Framework.Text
 
@@ -90,7 +89,6 @@ Namespace VALRETIA.Framework.Text
                 Return text
             End Try
         End Function
-
 
         ''' <summary>The integer value of a key; a text that is no number gives RC 3 and 0.</summary>
         Public Function GetNLInt(key As String, Optional ByRef rc As Integer = 0) As Integer

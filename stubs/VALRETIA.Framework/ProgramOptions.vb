@@ -6,10 +6,6 @@
 ' registered object, named by the class's XmlRoot name or else its class name; in it, one element
 ' per public read/write property, written by XmlSerializer (enums by name). Reading fills the
 ' registered objects in place; an element or property missing from the file leaves its value.
-Imports System.IO
-Imports System.Reflection
-Imports System.Xml
-Imports System.Xml.Serialization
 
 Namespace VALRETIA.Framework.Config
 

@@ -1,8 +1,6 @@
 ' Stand-in for the maker's dimension readers VALRETIA.SolidEdge.Basic.SEDimInfo, SEDimTolInfo and
 ' SEDimTolInfoEx, which can't be had. Only the members that the parts call. Values are kept in
 ' metres and shown in millimetres with the decimals set in the shared members.
-Imports System.Globalization
-Imports System.IO
 Imports SolidEdgeFrameworkSupport_VALRETIA
 
 Namespace VALRETIA.SolidEdge.Basic

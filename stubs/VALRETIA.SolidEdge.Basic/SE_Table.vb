@@ -2,7 +2,6 @@
 ' Only the members that the parts call. It draws a table of lines and text boxes on a sheet as one
 ' named group: a header block (first line, and a second language line below it) and the rows,
 ' starting at a reference corner; it finds, measures and deletes that group again.
-Imports System.IO
 Imports VALRETIA.Framework.Text
 
 Namespace VALRETIA.SolidEdge.Basic
