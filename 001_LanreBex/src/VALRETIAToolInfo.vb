@@ -5,7 +5,7 @@ Imports VALRETIA.Framework.Text
 ''' </summary>
 Friend Class VALRETIAToolInfo
     ''' <summary>
-    ''' The NLS of the tool's language that VALRETIATool.Start loaded.
+    ''' The NLS of the tool's language that VALRETIATool.StartTool loaded.
     ''' </summary>
     Friend Shared Function GetNLS() As NLS
         Return VALRETIATool.ToolNls

@@ -165,10 +165,10 @@ Public Class FormTransAdmin
 
     Private Sub SetLanguagesCombo(TheTrans As LangTranslations, PrimLang As Integer, ByRef cbo As ComboBox)
         cbo.Items.Clear()
-        ' Language indexes run from 1 to LanguageCount. Index keeps that number so
+        ' Index keeps the language's ID, which has gaps once a language is deleted, so
         ' CboLang_SelectedIndexChanged can read it back late-bound.
-        For Cnt As Integer = 1 To TheTrans.LanguageCount
-            cbo.Items.Add(New With {.Name = TheTrans.Language(Cnt), .Index = Cnt})
+        For Each LName As String In DirectCast(TheTrans, LangTranslationsEdit).GetLanguages
+            cbo.Items.Add(New With {.Name = LName, .Index = TheTrans.LanguageIndex(LName)})
         Next
         cbo.DisplayMember = "Name"
         cbo.ValueMember = "Index"

@@ -40,8 +40,7 @@ Public Module ImportExport
                 If ColNumbers.Count = 0 Then Continue For
                 Table.PrimaryKey = {Table.Columns(0)}
 
-                Dim LastRow = Sheet.LastRowUsed
-                For RowNo As Integer = FirstDataRow To If(LastRow Is Nothing, 0, LastRow.RowNumber)
+                For RowNo As Integer = FirstDataRow To Sheet.LastRowUsed.RowNumber
                     Dim KeyCell = ReadCell(Sheet.Cell(RowNo, ColNumbers(0)))
                     If KeyCell.ValueError OrElse KeyCell.CellText = "" Then Continue For
                     Dim Values(ColNumbers.Count - 1) As Object

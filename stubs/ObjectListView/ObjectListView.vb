@@ -75,14 +75,12 @@ Namespace BrightIdeasSoftware
     Public Class CellEditEventArgs
         Inherits EventArgs
 
-        Public Sub New(column As OLVColumn, item As OLVListItem, value As Object, newValue As Object)
-            Me.Column = column
+        Public Sub New(item As OLVListItem, value As Object, newValue As Object)
             ListViewItem = item
             Me.Value = value
             Me.NewValue = newValue
         End Sub
 
-        Public ReadOnly Property Column As OLVColumn
         Public ReadOnly Property ListViewItem As OLVListItem
         ''' <summary>The value before the edit.</summary>
         Public ReadOnly Property Value As Object
@@ -92,16 +90,14 @@ Namespace BrightIdeasSoftware
     Public Class CellRightClickEventArgs
         Inherits EventArgs
 
-        Public Sub New(model As Object, column As OLVColumn, location As Point)
+        Public Sub New(model As Object, column As OLVColumn)
             Me.Model = model
             Me.Column = column
-            Me.Location = location
         End Sub
 
         ''' <summary>The object of the row under the mouse, Nothing below the last row.</summary>
         Public ReadOnly Property Model As Object
         Public ReadOnly Property Column As OLVColumn
-        Public ReadOnly Property Location As Point
         ''' <summary>The handler sets the menu to show; Nothing shows none.</summary>
         Public Property MenuStrip As ContextMenuStrip
     End Class
@@ -206,7 +202,7 @@ Namespace BrightIdeasSoftware
                 SelectedItems.Clear()
                 item.Selected = True
             End If
-            Dim args As New CellRightClickEventArgs(If(item Is Nothing, Nothing, item.RowObject), column, p)
+            Dim args As New CellRightClickEventArgs(If(item Is Nothing, Nothing, item.RowObject), column)
             RaiseEvent CellRightClick(Me, args)
             If args.MenuStrip IsNot Nothing Then args.MenuStrip.Show(Me, p) Else MyBase.WndProc(m)
         End Sub
@@ -249,7 +245,7 @@ Namespace BrightIdeasSoftware
             Dim oldValue As Object = EditColumn.GetValue(EditItem.RowObject)
             EditColumn.PutValue(EditItem.RowObject, box.Text)
             EditItem.SubItems(EditColumn.Index).Text = box.Text
-            RaiseEvent CellEditFinished(Me, New CellEditEventArgs(EditColumn, EditItem, oldValue, box.Text))
+            RaiseEvent CellEditFinished(Me, New CellEditEventArgs(EditItem, oldValue, box.Text))
         End Sub
 
     End Class

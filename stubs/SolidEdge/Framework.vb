@@ -360,8 +360,7 @@ Namespace SolidEdgeFramework_VALRETIA
     End Class
 
     ''' <summary>
-    ''' A host command. Start activates it; setting Done terminates it. The host's other moments
-    ''' (deactivate, reactivate, idle, key press) are raised through the Raise methods.
+    ''' A host command. Start activates it; setting Done terminates it.
     ''' </summary>
     Public Class Command
         Public Event Activate()
@@ -378,10 +377,8 @@ Namespace SolidEdgeFramework_VALRETIA
 
         Public ReadOnly Property Type As SolidEdgeConstant_VALRETIA.seCommandType
         Public ReadOnly Property Mouse As New Mouse
-        Public ReadOnly Property IsRunning As Boolean
 
         Public Sub Start()
-            _IsRunning = True
             RaiseEvent Activate()
         End Sub
 
@@ -392,39 +389,14 @@ Namespace SolidEdgeFramework_VALRETIA
             Set(value As Boolean)
                 If value And Not _Done Then
                     _Done = True
-                    _IsRunning = False
                     RaiseEvent Terminate()
                 End If
             End Set
         End Property
-
-        Public Sub RaiseActivate()
-            If _IsRunning Then RaiseEvent Activate()
-        End Sub
-
-        Public Sub RaiseDeactivate()
-            If _IsRunning Then RaiseEvent Deactivate()
-        End Sub
-
-        ''' <summary>Returns what the handler asked through pbMore.</summary>
-        Public Function RaiseIdle(ByVal lCount As Integer) As Boolean
-            Dim More As Boolean = False
-            If _IsRunning Then RaiseEvent Idle(lCount, More)
-            Return More
-        End Function
-
-        Public Function RaiseKeyPress(ByVal KeyAscii As Short) As Short
-            If _IsRunning Then RaiseEvent KeyPress(KeyAscii)
-            Return KeyAscii
-        End Function
     End Class
 
     Public Class Mouse
         Public Event MouseClick(ByVal sButton As Short, ByVal sShift As Short, ByVal dX As Double, ByVal dY As Double, ByVal dZ As Double, ByVal pWindowDispatch As Object, ByVal lKeyPointType As Integer, ByVal pGraphicDispatch As Object)
-
-        Public Sub RaiseClick(ByVal sButton As Short, ByVal sShift As Short, ByVal dX As Double, ByVal dY As Double, Optional ByVal pGraphicDispatch As Object = Nothing)
-            RaiseEvent MouseClick(sButton, sShift, dX, dY, 0, Nothing, 0, pGraphicDispatch)
-        End Sub
     End Class
 
 End Namespace

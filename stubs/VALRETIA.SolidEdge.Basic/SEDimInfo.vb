@@ -105,7 +105,8 @@ Namespace VALRETIA.SolidEdge.Basic
         ''' <summary>Deviations of a class at a nominal size from SEClassesFile; False when not listed.</summary>
         Protected Function ReadClassDeviations(ByVal ClassName As String) As Boolean
             If Not File.Exists(SEClassesFile) Then Return False
-            Dim SizeMM As Double = Value * 1000
+            ' Rounded, so that a size computed as 50.00000000000001 falls in the band up to 50.
+            Dim SizeMM As Double = Math.Round(Value * 1000, 6)
             For Each Line As String In File.ReadAllLines(SEClassesFile)
                 Dim F() As String = Line.Split(";"c)
                 If Line.StartsWith("#") Or F.Length < 5 Then Continue For

@@ -122,8 +122,10 @@ Public Class SymColTests
         Assert.Equal({0.087, 0.1}, GroupCorner(Draft))
 
         SummaryGroups(Draft).Single.Move(0, 0, 0.05, 0.02)
+        ' The offset kept on the sheet (0 here, as the stand-in draws where asked) is added to the group's corner.
+        ToolOptions.SaveAttributesToSheet(Draft.ActiveSheet, "SymColDefault", "SymbolPosDiff", New VALRETIA.Framework.Geometry.Point2D With {.x = 0.001})
         MyCommands.StartCommand(0)
-        Assert.Equal({0.137, 0.12}, GroupCorner(Draft))
+        Assert.Equal({0.138, 0.12}, GroupCorner(Draft))
         ' With no placeholder value given, the default Rz10 follows "=".
         Assert.Equal("[Ra  6,3] ( [Ra 3,2] [] = [Rz10] )", SummaryText(Draft))
     End Sub
@@ -191,13 +193,15 @@ Public Class SymColTests
 
     <Fact>
     Public Sub PrivatePreferencesSavedAndRead()
+        ' The user's file outlives the run: a new position each time, so an old file can't pass.
+        Dim Left As Integer = Environment.TickCount And &HFFFF
         Dim Options As New MyProgramOptions("")
-        Options.PrivateConfig.Form1Left = 321
+        Options.PrivateConfig.Form1Left = Left
         Options.PrivateConfig.Form1Top = 45
         Options.SaveMyUserChanges()
         Dim Again As New MyProgramOptions("")
         Again.ReadMyUserChanges()
-        Assert.Equal({321, 45}, {Again.PrivateConfig.Form1Left, Again.PrivateConfig.Form1Top})
+        Assert.Equal({Left, 45}, {Again.PrivateConfig.Form1Left, Again.PrivateConfig.Form1Top})
     End Sub
 
     <Fact>

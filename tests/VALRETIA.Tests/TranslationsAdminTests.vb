@@ -73,10 +73,25 @@ Public Class TranslationsAdminTests
                  End Sub)
     End Sub
 
+    ' What MenuDeleteLang_Click does after its confirmation, for a language that is not the last.
+    <Fact>
+    Public Sub DeletedLanguageLeavesTheOthersToChoose()
+        WithForm(Sub(F, XmlFile)
+                     F.Translations.AddLanguage("FR", "French")
+                     F.Translations.DeleteAllTranslationsForLanguage("DE")
+                     F.Translations.DelLanguage("DE")
+                     Dim Flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+                     GetType(FormTransAdmin).GetMethod("InitTablesAndCombos", Flags).Invoke(F, {GetType(FormTransAdmin).GetField("MyNLS", Flags).GetValue(F)})
+                     F.CboLang.SelectedIndex = 1
+                     Assert.Equal({"EN", "FR"}, F.CboLang.Items.Cast(Of Object).Select(Function(L) CStr(L.Name)))
+                     Assert.Equal("French", F.TranslationList.AllColumns(2).ToolTipText)
+                 End Sub)
+    End Sub
+
     ' What the list raises when a cell of the second language has been edited.
     Private Shared Sub EditCell(F As FormTransAdmin, RowIndex As Integer, NewText As String)
         Dim Item = DirectCast(F.TranslationList.Items(RowIndex), OLVListItem)
-        Dim Args As New CellEditEventArgs(F.TranslationList.AllColumns(2), Item, Item.SubItems(2).Text, NewText)
+        Dim Args As New CellEditEventArgs(Item, Item.SubItems(2).Text, NewText)
         GetType(FormTransAdmin).GetMethod("TranslationList_CellEditFinished", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F, {F.TranslationList, Args})
     End Sub
 
