@@ -88,18 +88,28 @@ Namespace SolidEdgeFrameworkSupport_VALRETIA
         End Function
     End Class
 
+    ''' <summary>An object placed by one point, x and y; moving it moves that point.</summary>
+    Public MustInherit Class PlacedObject
+        Inherits SheetObject
+        Public Property x As Double
+        Public Property y As Double
+
+        Friend Overrides Sub Shift(ByVal dX As Double, ByVal dY As Double)
+            x += dX
+            y += dY
+        End Sub
+    End Class
+
     ''' <summary>
     ''' A text placed by its origin, the top left corner. Its measured size follows from the text:
     ''' each character 0.6 and each line 1.0 of TextSize, both times TextScale. A box of
     ''' igTextBoxType keeps a Width or Height set on it.
     ''' </summary>
     Public Class TextBox
-        Inherits SheetObject
+        Inherits PlacedObject
         Private _Width As Double
         Private _Height As Double
 
-        Public Property x As Double
-        Public Property y As Double
         Public Property Text As String = ""
         Public Property TextScale As Double = 1
         Public Property BorderOffset As Double
@@ -146,11 +156,6 @@ Namespace SolidEdgeFrameworkSupport_VALRETIA
         Friend Overrides Function Box() As Double()
             Return {x, y - Height, x + Width, y}
         End Function
-
-        Friend Overrides Sub Shift(ByVal dX As Double, ByVal dY As Double)
-            x += dX
-            y += dY
-        End Sub
     End Class
 
     Public Class Points2d
@@ -162,9 +167,7 @@ Namespace SolidEdgeFrameworkSupport_VALRETIA
     End Class
 
     Public Class Point2d
-        Inherits SheetObject
-        Public Property x As Double
-        Public Property y As Double
+        Inherits PlacedObject
         Public ReadOnly Property Style As New GeometryStyle2d
 
         Public Overrides ReadOnly Property Type As ObjectType
@@ -181,11 +184,6 @@ Namespace SolidEdgeFrameworkSupport_VALRETIA
         Friend Overrides Function Box() As Double()
             Return {x, y, x, y}
         End Function
-
-        Friend Overrides Sub Shift(ByVal dX As Double, ByVal dY As Double)
-            x += dX
-            y += dY
-        End Sub
     End Class
 
     Public Class Lines2d
