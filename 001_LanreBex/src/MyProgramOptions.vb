@@ -345,6 +345,9 @@ Friend Class MyProgramOptions
                     If UpgradeGlobalFromPreviousVersion(OldPrefs, GlobalPath, NewPrefs) Then
                         ' Must save an updated User version
                         SaveToUserUpgradePath(NewPrefs, version + 1)
+                    Else
+                        ' The outdated file could not be read: nothing is upgraded or saved.
+                        Exit Function
                     End If
                 Case 1
                     ' Any version from 1 up throws NotImplementedException, which leaves
@@ -357,8 +360,7 @@ Friend Class MyProgramOptions
         If Not NewPrefs Is Nothing Then
             _Options.AddGlobalOption(NewPrefs)
         End If
-        ' Shown whenever the loop completes, whether or not the old file could be read or
-        ' saved.
+        ' Shown once the old file has been read and its upgraded copy saved.
         txt = VALRETIATool.ToolNls.GetNLString("MessageText.WrongPreferenceVersion", Nothing, UserGlobalName, Path.GetDirectoryName(GlobalPath))
         MsgBox(txt, MsgBoxStyle.Exclamation)
         UpgradeGlobalPrefs = True

@@ -8,7 +8,7 @@ Public Class TolTablePreferences
     Private Const ATTR_LIST_NAME As String = "PBUSETools"
     Private Const ATTR_NAME_TOL_TAB As String = "TolTableAttr"
 
-    <Category("Class"), Description("Version of these preferences = 1, do NOT change"), DefaultValue(1)>
+    <Category("Class"), Description("Version of these preferences = 1, do NOT change"), DefaultValue(0)>
     Public Property FilePrefsVersion As Integer = 0
     ''' Version of these preferences, default for Version 1 = 1, do NOT change
     <Browsable(False), XmlIgnore>

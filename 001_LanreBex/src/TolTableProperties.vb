@@ -249,6 +249,8 @@ Friend Class TolTableProperties
                 End If
             End If
         Catch ex As Exception
+            ' The language list is incomplete, so a stored second language may have no entry in it.
+            If Not _TablePreferences.DoMultiLanguage Then _TablePreferences.SecondLanguageRow = ""
         End Try
 
         ' Each list is filled only when empty, so values set from outside are kept.
@@ -788,9 +790,9 @@ Friend Class TolTableProperties
             Else
                 Dim allVariants As String = ""
                 ' In single-language mode the tooltip lists every LangList entry from index 1 on,
-                ' joined by commas, e.g. "en,fr". Index 0 is the blank entry and is skipped.
-                ' LangList must hold at least two entries here.
-                allVariants = _LangList.Item(1)
+                ' joined by commas, e.g. "en,fr". Index 0 is the blank entry and is skipped; with
+                ' no other entry the list stays empty.
+                If _LangList.Count > 1 Then allVariants = _LangList.Item(1)
                 For i As Integer = 2 To _LangList.Count - 1
                     allVariants = allVariants & "," & _LangList.Item(i)
                 Next

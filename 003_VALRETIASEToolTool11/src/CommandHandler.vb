@@ -276,7 +276,7 @@ Partial Class CommandHandler
 
     Private Sub CmdIdleHandler(ByVal lCount As Integer, ByRef pbMore As Boolean)
         If Not _IsDeactivated Then
-            If Not _CmdDefinition.DoDialog And _CmdDefinition.DialogFloating Then
+            If _CmdDefinition.DoDialog And _CmdDefinition.DialogFloating Then
                 If VALRETIATool.SEApplication.WindowState = SolidEdgeConstant_VALRETIA.seWindowState.seWindowStateMinimized Then
                     FormSwitchDisplay(False)
                 Else

@@ -50,12 +50,15 @@ Module ModuleDrawSymbols
                           CurrentConfig.Gap2)
 
         Dim posEndPoint As VALRETIA.Framework.Geometry.Point2D = GroupUtil.GetSymbolGroupPosition(ThisSheet)
-        ' Differenz zum daum der Symboloberganges speichern
-        Dim newPosDiff As New VALRETIA.Framework.Geometry.Point2D
-        ' Example: start 0.1 and read-back 0.098 store x = 0.002.
-        newPosDiff.x = StartPoint.x - posEndPoint.x
-        newPosDiff.y = StartPoint.y - posEndPoint.y
-        VALRETIATool.ToolOptions.SaveAttributesToSheet(ThisSheet, "SymColDefault", "SymbolPosDiff", newPosDiff)
+        ' With no group drawn there is no position to read back, and no offset is stored.
+        If posEndPoint IsNot Nothing Then
+            ' Differenz zum daum der Symboloberganges speichern
+            Dim newPosDiff As New VALRETIA.Framework.Geometry.Point2D
+            ' Example: start 0.1 and read-back 0.098 store x = 0.002.
+            newPosDiff.x = StartPoint.x - posEndPoint.x
+            newPosDiff.y = StartPoint.y - posEndPoint.y
+            VALRETIATool.ToolOptions.SaveAttributesToSheet(ThisSheet, "SymColDefault", "SymbolPosDiff", newPosDiff)
+        End If
         ReleaseCOM(ThisSheet)
         CurrentConfig = Nothing
     End Sub

@@ -44,7 +44,8 @@ Module SE_Tool_Functions
 
     ''' <summary>
     ''' Two branches. With no set held yet, it fetches two sets from the active document and colors
-    ''' them. With sets already held, it deletes both from the document instead.
+    ''' them. With sets already held, it deletes both from the document and lets them go, so the
+    ''' next call fetches new ones.
     ''' </summary>
     Public Sub InitHighlight(ByRef oAppl As SolidEdgeFramework_VALRETIA.Application)
         Dim oDraftDoc As SolidEdgeFramework_VALRETIA.SolidEdgeDocument = Nothing
@@ -54,7 +55,7 @@ Module SE_Tool_Functions
             Try
                 oDraftDoc = oAppl.ActiveDocument
                 oHighlights = oDraftDoc.HighlightSets
-                If (oHighlights.Count = 0) Then
+                If (oHighlights.Count < 2) Then
                     oHighlight1 = oHighlights.Add
                     oHighlight2 = oHighlights.Add
                 Else
@@ -80,6 +81,8 @@ Module SE_Tool_Functions
                 oHighlight2.Delete()
             Catch ex As System.Exception
             End Try
+            oHighlight1 = Nothing
+            oHighlight2 = Nothing
         End If
     End Sub
 

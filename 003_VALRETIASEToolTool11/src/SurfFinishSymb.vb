@@ -339,12 +339,13 @@ Public Class SurfFinishSymb
                 _ProductionMethod = args(1).Replace("/", vbCr)
             End If
         Else
-            ' The fixed phrase is compared case-insensitively. The symbol gets no roughness or
-            ' method text.
+            ' The fixed phrase is compared case-insensitively. The symbol is the removal-prohibited
+            ' one, which also marks a surface left as the previous production made it, and gets no
+            ' roughness or method text.
             If SymbolText.ToLower = "previous production state" Then
                 _SamplingLength = ""
                 _ProductionMethod = ""
-                _SurfaceFinishSymbol = SolidEdgeConstants_VALRETIA.DimSurfTextureSymTypeConstants.igDimSurfaceTextureRemovalRequired
+                _SurfaceFinishSymbol = SolidEdgeConstants_VALRETIA.DimSurfTextureSymTypeConstants.igDimSurfaceTexureRemovalProhibited
             Else
                 Dim args As String()
                 Dim sTemp As Double

@@ -17,7 +17,7 @@ Public Class ToolGlobalPreferences
     ''' class writes. It starts at 0 and is set to 1 by UpgradeFromPreviousVersion.
     ''' </summary>
     <Category("Class"),
-    Description("Version of these preferences = 1, do NOT change"), DisplayName("FilePrefsVersion"), DefaultValue(1)>
+    Description("Version of these preferences = 1, do NOT change"), DisplayName("FilePrefsVersion"), DefaultValue(0)>
     Public Property FilePrefsVersion() As Integer
         Get
             Return Me._FilePrefsVersion

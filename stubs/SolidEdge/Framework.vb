@@ -99,12 +99,19 @@ Namespace SolidEdgeFramework_VALRETIA
             _Params(Parameter) = Value
         End Sub
 
+        Private ReadOnly _Commands As New List(Of Command)
+
         Public Function CreateCommand(ByVal CmdType As SolidEdgeConstant_VALRETIA.seCommandType) As Command
-            Return New Command(CmdType)
+            _Commands.Add(New Command(CmdType))
+            Return _Commands.Last
         End Function
 
-        ''' <summary>Nothing waits in memory for idle time, so there is nothing to process.</summary>
+        ''' <summary>The host's idle time: each command not done yet gets its Idle event.</summary>
         Public Sub DoIdle()
+            _Commands.RemoveAll(Function(c) c.Done)
+            For Each c As Command In _Commands.ToList
+                c.RaiseIdle()
+            Next
         End Sub
     End Class
 
@@ -380,6 +387,11 @@ Namespace SolidEdgeFramework_VALRETIA
 
         Public Sub Start()
             RaiseEvent Activate()
+        End Sub
+
+        Friend Sub RaiseIdle()
+            Dim More As Boolean
+            RaiseEvent Idle(0, More)
         End Sub
 
         Public Property Done As Boolean

@@ -4,7 +4,8 @@
 ' It keeps option objects in XML files: a global file (GlobalFileName) shared by all users and a
 ' private file (<PrivatePath>\<name>.xml) per user. The root element <Options> holds one element per
 ' registered object, named by the class's XmlRoot name or else its class name; in it, one element
-' per public read/write property, written by XmlSerializer (enums by name). Reading fills the
+' per public read/write property, written by XmlSerializer (enums by name); as XmlSerializer does
+' for a whole object, a value equal to the property's DefaultValue is left out. Reading fills the
 ' registered objects in place; an element or property missing from the file leaves its value.
 
 Namespace VALRETIA.Framework.Config
@@ -119,6 +120,8 @@ Namespace VALRETIA.Framework.Config
                 For Each opt As Object In Options
                     Dim elem As XmlElement = root.AppendChild(doc.CreateElement(ElementName(opt.GetType())))
                     For Each p As PropertyInfo In OptionProperties(opt.GetType())
+                        Dim DefaultOfProperty As ComponentModel.DefaultValueAttribute = CType(Attribute.GetCustomAttribute(p, GetType(ComponentModel.DefaultValueAttribute)), ComponentModel.DefaultValueAttribute)
+                        If DefaultOfProperty IsNot Nothing AndAlso Object.Equals(DefaultOfProperty.Value, p.GetValue(opt, Nothing)) Then Continue For
                         Dim part As New XmlDocument
                         Using w As New StringWriter
                             SerializerFor(p).Serialize(w, p.GetValue(opt, Nothing))

@@ -166,6 +166,8 @@ Public Class ClsTabTests
             Assert.Equal(Prefs.TableForm.Limits, .TabellenForm)
         End With
         Assert.True(File.Exists(Upgraded) And File.Exists(Upgraded & ".Bak1"))
+        ' The upgraded file reads as the current version: no second upgrade.
+        Assert.Equal(0, ClosingMessageBoxes(Sub() Assert.True(New LanreBex.MyProgramOptions(Options.GlobalPrefsUserPath).HasGlobalPrefs)))
 
         Options = New LanreBex.MyProgramOptions(GlobalDir)
         Assert.Equal("", Options.GlobalPrefsError)
@@ -187,6 +189,8 @@ Public Class ClsTabTests
         Assert.Equal("Size, maximum, minimum", Props.TableColumnsList(4).Value)
         Assert.Equal("Center", Props.AlignmentList(2).Value)
         Assert.Equal("Second header line besides en-US: one of de-DE", Props.LangTipWPF)
+        ' No language file but the primary one's: only the blank entry.
+        Assert.Equal("Second header line besides : one of ", New TolTableProperties(New Prefs With {.PrimaryLanguage = ""}).LangTipWPF)
 
         Dim Changed As New List(Of String)
         AddHandler Props.PropertyChanged, Sub(s, e) Changed.Add(e.PropertyName)

@@ -138,7 +138,7 @@ Public Class SymColTests
         Assert.Equal("Ra  3,2" & vbCr & "Rz 12", Parsed.SamplingLength)
         Assert.Equal("ground" & vbCr & "geschliffen", Parsed.ProductionMethod)
         Parsed.GetSymbolFromString("Previous Production State")
-        Assert.Equal(SymType.igDimSurfaceTextureRemovalRequired, Parsed.SurfaceFinishSymbol)
+        Assert.Equal(SymType.igDimSurfaceTexureRemovalProhibited, Parsed.SurfaceFinishSymbol)
         Assert.Equal("", Parsed.SamplingLength)
 
         Dim Placeholders As List(Of SurfFinishSymb) = SurfFinishSymb.GetSymbolsForPlaceholders(New List(Of String) From {"(a)(1)Rz 16", " ", "(A)Ra 1"})
@@ -189,6 +189,45 @@ Public Class SymColTests
         Assert.Equal(0.3, Prefs.StartPos.LookupByPaperSize(ToolGlobalPreferences.PaperSize.IsoA3Wide).StartX)
         Assert.Equal(0.05, Prefs.StartPos.LookupByPaperSize(ToolGlobalPreferences.PaperSize.IsoA4Tall).StartY)
         Assert.Null(Prefs.StartPos.LookupByPaperSize(ToolGlobalPreferences.PaperSize.IsoA5Wide))
+
+        ' The upgraded preferences written back are read as version 1, not upgraded again.
+        Prefs.StartPos.LookupByPaperSize(ToolGlobalPreferences.PaperSize.IsoA3Wide).StartX = 0.25
+        Dim NewFile As New ProgramOptions("SymCol") With {.GlobalFileName = OldFile.GlobalFileName}
+        NewFile.AddGlobalOption(Prefs)
+        Assert.True(NewFile.InitializeGlobal(True))
+        Assert.Equal(0.25, New MyProgramOptions(Folder).GlobalConfig.StartPos.LookupByPaperSize(ToolGlobalPreferences.PaperSize.IsoA3Wide).StartX)
+    End Sub
+
+    <Fact>
+    Public Sub FloatingDialogHiddenWhileHostMinimized()
+        Dim Draft As DraftDocument = NewDraft("Ra 3,2")
+        With MyCommands.CommandDefinitions(0)
+            .DoDialog = True
+            .DialogFloating = True
+            .DialogTypes = New List(Of Type) From {GetType(Windows.Forms.Form)}
+        End With
+        MyCommands.StartCommand(0)
+        Dim Dialog As Windows.Forms.Form = MyCommands.CurrentCommand.ActiveDialog
+        Assert.True(Dialog.Visible)
+        SEApplication.WindowState = SolidEdgeConstant_VALRETIA.seWindowState.seWindowStateMinimized
+        SEApplication.DoIdle()
+        Assert.False(Dialog.Visible)
+        MyCommands.TerminateCommand()
+    End Sub
+
+    <Fact>
+    Public Sub HighlightSetsFetchedAgainAfterDelete()
+        Dim App As New Application
+        Dim Draft As DraftDocument = App.Documents.Add("SolidEdge.DraftDocument")
+        Draft.HighlightSets.Add()
+        InitHighlight(App)
+        Assert.Equal(3, Draft.HighlightSets.Count)
+        InitHighlight(App)
+        Assert.Equal(1, Draft.HighlightSets.Count)
+        InitHighlight(App)
+        oFirstElement = Draft.ActiveSheet
+        UpdateHighlight1()
+        Assert.Equal({Draft.ActiveSheet}, Draft.HighlightSets.Item(2).DrawnItems)
     End Sub
 
     <Fact>
