@@ -573,7 +573,12 @@ Public Class FormTransAdmin
         CultureSource = "OS: " & CultureToolWindows & ", HKEY_CURRENT_USER: " & CultureToolUser
 
         Dim clsid As New Guid("42E042A6-18A0-11D5-BBB2-00C04F79BEA5")
-        SeInstallData = CreateObject("SolidEdge.InstallData")
+        ' Without the host's install data (class not registered), SeInstallData stays Nothing.
+        Try
+            SeInstallData = CreateObject("SolidEdge.InstallData")
+        Catch ex As Exception
+
+        End Try
         If Not (SeInstallData Is Nothing) Then
             SE_Version = SeInstallData.GetMajorVersion.ToString
 
@@ -628,7 +633,8 @@ Public Class FormTransAdmin
             Else
                 ContextMenuKey.Items(1).Enabled = True
                 ContextMenuKey.Items(2).Enabled = True
-                ContextMenuKey.Items(3).Enabled = True
+                ' As in CboLang_SelectedIndexChanged, no key is removed from the primary language.
+                ContextMenuKey.Items(3).Enabled = Not SecLang = PrimLang
                 Return ContextMenuKey
             End If
         End If

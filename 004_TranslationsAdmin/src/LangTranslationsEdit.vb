@@ -408,8 +408,8 @@ Public Class LangTranslationsEdit
 
         ' Category names are themselves translated as keywords (see GetTranslatedCategories). This
         ' second pass removes the name translations, in every category, whose key equals
-        ' CategoryName.
-        sqlResult = From L As DataRow In Dataset.Tables(DT_TRAN) Where L.Field(Of String)("Keyword") = CategoryName
+        ' CategoryName. Rows the first pass only marked as deleted can no longer be read.
+        sqlResult = From L As DataRow In Dataset.Tables(DT_TRAN) Where L.RowState <> DataRowState.Deleted AndAlso L.Field(Of String)("Keyword") = CategoryName
         For i As Integer = sqlResult.Count - 1 To 0 Step -1
             sqlResult.ElementAtOrDefault(i).Delete()
             _DataChanged = True
@@ -622,6 +622,8 @@ Public Class LangTranslationsEdit
             Next
 
             Dim AllKeysList As List(Of TranslationInfo) = GetTranslationKeyInfo(0, tmpCat)
+            ' An unknown category has no key list and stays an empty table.
+            If AllKeysList Is Nothing Then Continue For
             For Each keyInfo In AllKeysList
                 ' Rows.Add with one value fills only the key column; the language columns are set
                 ' below. The primary key on that column holds because the key list is grouped per

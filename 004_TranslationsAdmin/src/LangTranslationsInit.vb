@@ -13,8 +13,8 @@ Public Class LangTranslationsInit
 
     ' Save the dataset to its XML file when there are changes
     Public Function SaveToXMLFile(CreateSchema As Boolean) As Boolean
-        ' With the parameterless constructor the source file is empty, so the write throws and
-        ' False is returned.
+        ' With the parameterless constructor the source file is empty, so the write throws, its
+        ' message is shown and False is returned.
         Return SaveToXMLFile(_SourceFile, CreateSchema)
     End Function
 
@@ -39,7 +39,8 @@ Public Class LangTranslationsInit
                 Return False
             End If
         Catch ex As Exception
-            ' Any write error, such as a bad path or denied access, is reported only as False.
+            ' Any write error, such as a bad path or denied access, is shown, then False returned.
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
             Return False
         End Try
     End Function

@@ -57,6 +57,9 @@ Public Class TranslationsAdminTests
                      Assert.Equal({"Open", "Open file", "Open file"}, Row(F.TranslationList, 0))
                      Assert.True(F.MenuDeleteCat.Enabled)
                      Assert.False(F.MenuDeleteLang.Enabled)
+                     ' Right click on a key row: no key is removed from the primary language either.
+                     GetType(FormTransAdmin).GetMethod("DecideRightClickMenu", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F, {F.LangKeyList.Items(0), Nothing})
+                     Assert.False(F.MenuDeleteKeyLang.Enabled)
                  End Sub)
     End Sub
 
@@ -191,6 +194,10 @@ Public Class TranslationsAdminTests
         Assert.True(T.DelCategory("DIALOG"))
         Assert.Equal({3, 12}, {T.CategoryCount, T.TranslationCount})
         Assert.False(T.DelCategory("INTERN"))
+        ' Accepted rows are only marked as deleted, and the category's name translations go too.
+        T.Dataset.AcceptChanges()
+        Assert.True(T.DeleteAllTranslationsForCategory("MENU"))
+        Assert.Equal(9, T.Dataset.GetChanges.Tables.Cast(Of DataTable).Sum(Function(D) D.Rows.Count))
     End Sub
 
     <Fact>
@@ -198,7 +205,7 @@ Public Class TranslationsAdminTests
         Dim XmlFile = CopyShipped()
         Dim T As New LangTranslationsEdit(XmlFile)
         T.AddKey("MENU", "EN", "Exit", "Exit program")
-        Assert.False(T.SaveToXMLFile(Path.Combine(XmlFile, "no", "Translations.xml"), True))
+        Assert.Equal(1, ClosingMessageBoxes(Sub() Assert.False(T.SaveToXMLFile(Path.Combine(XmlFile, "no", "Translations.xml"), True))))
         Assert.True(T.DataChanged)
         Assert.Equal(XmlFile, T.SourceFile)
     End Sub
