@@ -30,6 +30,13 @@ Public Class TranslationsAdminTests
         End Try
     End Sub
 
+    Private Const Hidden As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+
+    ' Calls one of the form's own handlers or methods, as the form itself does.
+    Private Shared Sub CallPrivate(F As FormTransAdmin, Name As String, ParamArray Args As Object())
+        GetType(FormTransAdmin).GetMethod(Name, Hidden).Invoke(F, Args)
+    End Sub
+
     Private Shared Function Row(List As DataListView, Index As Integer) As String()
         Return List.Items(Index).SubItems.Cast(Of Windows.Forms.ListViewItem.ListViewSubItem).Select(Function(S) S.Text).ToArray
     End Function
@@ -58,7 +65,7 @@ Public Class TranslationsAdminTests
                      Assert.True(F.MenuDeleteCat.Enabled)
                      Assert.False(F.MenuDeleteLang.Enabled)
                      ' Right click on a key row: no key is removed from the primary language either.
-                     GetType(FormTransAdmin).GetMethod("DecideRightClickMenu", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F, {F.LangKeyList.Items(0), Nothing})
+                     CallPrivate(F, "DecideRightClickMenu", F.LangKeyList.Items(0), Nothing)
                      Assert.False(F.MenuDeleteKeyLang.Enabled)
                  End Sub)
     End Sub
@@ -83,8 +90,7 @@ Public Class TranslationsAdminTests
                      F.Translations.AddLanguage("FR", "French")
                      F.Translations.DeleteAllTranslationsForLanguage("DE")
                      F.Translations.DelLanguage("DE")
-                     Dim Flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-                     GetType(FormTransAdmin).GetMethod("InitTablesAndCombos", Flags).Invoke(F, {GetType(FormTransAdmin).GetField("MyNLS", Flags).GetValue(F)})
+                     CallPrivate(F, "InitTablesAndCombos", GetType(FormTransAdmin).GetField("MyNLS", Hidden).GetValue(F))
                      F.CboLang.SelectedIndex = 1
                      Assert.Equal({"EN", "FR"}, F.CboLang.Items.Cast(Of Object).Select(Function(L) CStr(L.Name)))
                      Assert.Equal("French", F.TranslationList.AllColumns(2).ToolTipText)
@@ -95,7 +101,7 @@ Public Class TranslationsAdminTests
     Private Shared Sub EditCell(F As FormTransAdmin, RowIndex As Integer, NewText As String)
         Dim Item = DirectCast(F.TranslationList.Items(RowIndex), OLVListItem)
         Dim Args As New CellEditEventArgs(Item, Item.SubItems(2).Text, NewText)
-        GetType(FormTransAdmin).GetMethod("TranslationList_CellEditFinished", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F, {F.TranslationList, Args})
+        CallPrivate(F, "TranslationList_CellEditFinished", F.TranslationList, Args)
     End Sub
 
     <Fact>
