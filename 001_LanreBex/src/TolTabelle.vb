@@ -277,7 +277,7 @@ Module TolTabelle
     End Function
 
     ''' <summary>
-    ''' This is True only for a sheet of section type 0. It is False when no sheet is set or the
+    ''' This is True only for a sheet of the working section. It is False when no sheet is set or the
     ''' lookup fails.
     ''' </summary>
     Public Function IsSheetAllowedForPMTable() As Boolean
@@ -293,7 +293,7 @@ Module TolTabelle
 
             Try
                 Section = _CurrentSheet.Section
-                TestSheet = Section.Type = CType(0, SolidEdgeDraft_VALRETIA.SheetSectionTypeConstants)
+                TestSheet = Section.Type = SolidEdgeDraft_VALRETIA.SheetSectionTypeConstants.igWorkingSection
                 ' Returning inside Try still runs Finally, so Section is released.
                 Return TestSheet
 
@@ -344,7 +344,7 @@ Module TolTabelle
                 ThisSection = _CurrentSheet.Section
 
                 Select Case ThisSection.Type
-                    Case CType(0, SolidEdgeDraft_VALRETIA.SheetSectionTypeConstants)
+                    Case SolidEdgeDraft_VALRETIA.SheetSectionTypeConstants.igWorkingSection
                         SheetName = _CurrentSheet.Name
 
                         'Vorderblattname
@@ -384,9 +384,9 @@ Module TolTabelle
 
                         End If
 
-                    Case CType(1, SolidEdgeDraft_VALRETIA.SheetSectionTypeConstants)
-                        ' This is caught below, so a sheet of section type 1 ends with Nothing and
-                        ' NotFound, and SheetName keeps its previous value.
+                    Case SolidEdgeDraft_VALRETIA.SheetSectionTypeConstants.igBackgroundSection
+                        ' This is caught below, so a sheet of the background section ends with
+                        ' Nothing and NotFound, and SheetName keeps its previous value.
                         Throw New NotImplementedException
 
                 End Select
@@ -424,7 +424,7 @@ Module TolTabelle
                 ThisSection = _CurrentSheet.Section
 
                 Select Case ThisSection.Type
-                    Case CType(0, SolidEdgeDraft_VALRETIA.SheetSectionTypeConstants)
+                    Case SolidEdgeDraft_VALRETIA.SheetSectionTypeConstants.igWorkingSection
 
                         If Not SaveToBackground Then
                             'The properties are saved on the front Sheet
@@ -442,9 +442,9 @@ Module TolTabelle
 
                         End If
 
-                    ' For section type 1 the attributes go on the current sheet and are flagged as
-                    ' background options, whatever SaveToBackground says.
-                    Case CType(1, SolidEdgeDraft_VALRETIA.SheetSectionTypeConstants)
+                    ' For the background section the attributes go on the current sheet and are
+                    ' flagged as background options, whatever SaveToBackground says.
+                    Case SolidEdgeDraft_VALRETIA.SheetSectionTypeConstants.igBackgroundSection
                         TolTablePreferences.SavePasTabAttributes(_CurrentSheet, PasTabAttr)
                         FoundBackgroundSheetOptions = True
 
@@ -480,8 +480,8 @@ Module TolTabelle
 
                 ThisSection = _CurrentSheet.Section
 
-                ' Only sheets of section type 0 are cleared. Errors are swallowed.
-                If ThisSection.Type = CType(0, SolidEdgeDraft_VALRETIA.SheetSectionTypeConstants) Then
+                ' Only sheets of the working section are cleared. Errors are swallowed.
+                If ThisSection.Type = SolidEdgeDraft_VALRETIA.SheetSectionTypeConstants.igWorkingSection Then
                     TolTablePreferences.ClearPasTabAttributes(_CurrentSheet)
                     FoundSheetOptions = False
                 End If
@@ -756,9 +756,9 @@ Module TolTabelle
         For TmpIndex = 1 To DimCount
 
             ThisDim = ThisDims.Item(TmpIndex)
-            ' Read mode 0 gives the entry added to the list; a fit's shaft class follows as a second
-            ' entry read with mode 1.
-            Dim TmpSEDimTolInfo As New SEDimTolInfoEx(ThisDim, True, CType(0, SEDimTolInfo.ToleranceClassReadMode))
+            ' The hole class gives the entry added to the list; a fit's shaft class follows as a
+            ' second entry.
+            Dim TmpSEDimTolInfo As New SEDimTolInfoEx(ThisDim, True, SEDimTolInfo.ToleranceClassReadMode.HoleClass)
 
             Select Case DimFilter
                 Case TolTablePreferences.DimFilterConstants.OnlyClasses
@@ -768,7 +768,7 @@ Module TolTabelle
                         'Add Class and Hole Class
                         If Not TmpSEDimTolInfo Is Nothing Then
                             If TmpSEDimTolInfo.HasHoleShaftClass Then
-                                TmpSEDimTolInfo = New SEDimTolInfoEx(ThisDim, True, CType(1, SEDimTolInfo.ToleranceClassReadMode))
+                                TmpSEDimTolInfo = New SEDimTolInfoEx(ThisDim, True, SEDimTolInfo.ToleranceClassReadMode.ShaftClass)
                                 ReturnList.Add(TmpSEDimTolInfo)
                             End If
                         End If
@@ -783,7 +783,7 @@ Module TolTabelle
                         'Add Class and Hole Class
                         If Not TmpSEDimTolInfo Is Nothing Then
                             If TmpSEDimTolInfo.HasHoleShaftClass Then
-                                TmpSEDimTolInfo = New SEDimTolInfoEx(ThisDim, True, CType(1, SEDimTolInfo.ToleranceClassReadMode))
+                                TmpSEDimTolInfo = New SEDimTolInfoEx(ThisDim, True, SEDimTolInfo.ToleranceClassReadMode.ShaftClass)
                                 ReturnList.Add(TmpSEDimTolInfo)
                             End If
                         End If
@@ -1000,7 +1000,7 @@ Module TolTabelle
                 ThisTextBox.BorderOffset = TabAttributes.TablePreferences.RandOffset
                 ThisTextBox.Text = TestText
                 ' The placement type is set before Width and Height are read.
-                ThisTextBox.PlacementType = CType(2, SolidEdgeFrameworkSupport_VALRETIA.TextPlacementTypeConstants)
+                ThisTextBox.PlacementType = SolidEdgeFrameworkSupport_VALRETIA.TextPlacementTypeConstants.igTextStringType
 
                 BoxWidth = ThisTextBox.Width + (2 * ThisTextBox.BorderOffset)
                 BoxHeight = ThisTextBox.Height + (2 * ThisTextBox.BorderOffset)

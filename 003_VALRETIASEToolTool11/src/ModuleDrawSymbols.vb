@@ -123,7 +123,7 @@ Module ModuleDrawSymbols
                     ' this call.
                     If PlaceholderSymbols.Count = 0 Then
                         PlaceholderSymbols.Add(New SurfFinishSymb)
-                        PlaceholderSymbols.Item(0).SurfaceFinishSymbol = CType(2, SolidEdgeConstants_VALRETIA.DimSurfTextureSymTypeConstants)
+                        PlaceholderSymbols.Item(0).SurfaceFinishSymbol = SolidEdgeConstants_VALRETIA.DimSurfTextureSymTypeConstants.igDimSurfaceTextureRemovalRequired
                         PlaceholderSymbols.Item(0).SamplingLength = "Rz10"
 
                     End If
@@ -180,7 +180,7 @@ Module ModuleDrawSymbols
         textbox(0).Edit.UnderLine = False
         textbox(0).TextScale = 1
         textbox(0).Text = strTextContent
-        textbox(0).PlacementType = CType(2, SolidEdgeFrameworkSupport_VALRETIA.TextPlacementTypeConstants)
+        textbox(0).PlacementType = SolidEdgeFrameworkSupport_VALRETIA.TextPlacementTypeConstants.igTextStringType
         textbox(0).Edit.Font = VALRETIATool.ToolOptions.GlobalConfig.Font
         textbox(0).Edit.TextSize = dTextSize
         textbox(0).SetOrigin(Start.x, Start.y + OffsetY)

@@ -202,10 +202,10 @@ Module SE_Tool_Functions
         Dim ObjType As SolidEdgeConstants_VALRETIA.ObjectType = GetSEObjectCOMType(GraphicDispatch)
         Dim ReturnValue As Boolean = False
 
-        If ObjType = -1879909117 Then
+        If ObjType = SolidEdgeConstants_VALRETIA.ObjectType.igPart Then
             SelectedPart = GraphicDispatch
             ReturnValue = True
-        ElseIf ObjType = -768828720 Then
+        ElseIf ObjType = SolidEdgeConstants_VALRETIA.ObjectType.igReference Then
             SelectedPart = Nothing
         End If
         Return ReturnValue
@@ -224,10 +224,10 @@ Module SE_Tool_Functions
         ' Starts as an empty array so the release loop in Finally is safe when the call fails
         ' before filling it.
         dummy3 = Array.CreateInstance(GetType(Object), 0)
-        If (ObjType = -1879909117) Then
+        If (ObjType = SolidEdgeConstants_VALRETIA.ObjectType.igPart) Then
             SelectedOcc = GraphicDispatch
             ReturnValue = True
-        ElseIf (ObjType = -768828720) Then
+        ElseIf (ObjType = SolidEdgeConstants_VALRETIA.ObjectType.igReference) Then
             Try
                 GraphicDispatchReference = GraphicDispatch
 
@@ -260,7 +260,7 @@ Module SE_Tool_Functions
         ReleaseCOM(SelectedCS)
         SelectedCS = Nothing
         ReturnValue = False
-        If GetSEObjectCOMType(GraphicDispatch) = -768828720 Then
+        If GetSEObjectCOMType(GraphicDispatch) = SolidEdgeConstants_VALRETIA.ObjectType.igReference Then
             Try
                 oCSParent = GraphicDispatch.Parent
                 oCSParentOwner = GraphicDispatch.Object
@@ -295,7 +295,7 @@ Module SE_Tool_Functions
             tmpEdge = GraphicDispatch
             tmpGeometry = tmpEdge.Geometry
             Dim eType As GNTTypePropertyConstants = GetSEObjectCOMType(tmpGeometry)
-            If eType = 167551105 Then
+            If eType = GNTTypePropertyConstants.igCircle Then
                 EdgeType = eType
                 SelectedEdge = tmpEdge
                 ReturnValue = True

@@ -150,19 +150,19 @@ Friend Class SurfaceDialog
                 If Options Then
                     _symbol.SurfaceFinishSymbol = CType(6, SolidEdgeConstants_VALRETIA.DimSurfTextureSymTypeConstants)
                 Else
-                    _symbol.SurfaceFinishSymbol = CType(3, SolidEdgeConstants_VALRETIA.DimSurfTextureSymTypeConstants)
+                    _symbol.SurfaceFinishSymbol = SolidEdgeConstants_VALRETIA.DimSurfTextureSymTypeConstants.igDimSurfaceTexureRemovalProhibited
                 End If
             Case 1
                 If Options Then
                     _symbol.SurfaceFinishSymbol = CType(4, SolidEdgeConstants_VALRETIA.DimSurfTextureSymTypeConstants)
                 Else
-                    _symbol.SurfaceFinishSymbol = CType(1, SolidEdgeConstants_VALRETIA.DimSurfTextureSymTypeConstants)
+                    _symbol.SurfaceFinishSymbol = SolidEdgeConstants_VALRETIA.DimSurfTextureSymTypeConstants.igDimSurfaceTexureBasic
                 End If
             Case 2
                 If Options Then
                     _symbol.SurfaceFinishSymbol = CType(5, SolidEdgeConstants_VALRETIA.DimSurfTextureSymTypeConstants)
                 Else
-                    _symbol.SurfaceFinishSymbol = CType(2, SolidEdgeConstants_VALRETIA.DimSurfTextureSymTypeConstants)
+                    _symbol.SurfaceFinishSymbol = SolidEdgeConstants_VALRETIA.DimSurfTextureSymTypeConstants.igDimSurfaceTextureRemovalRequired
                 End If
         End Select
 

@@ -26,8 +26,8 @@ Module ToolBase
     Public Const MY_TOOL_DEFAULT_LANGUAGE As String = "en-US"
     Public Const MY_TOOL_NEEDS_GLOBAL_PREFS As Boolean = False
     ''' <summary>
-    ''' Must match the number of definitions built in ToolCommands.InitCommandList (loop 0 To 0) and
-    ''' the CommandId values.
+    ''' The number of definitions built in ToolCommands.InitCommandList; must match the CommandId
+    ''' values.
     ''' </summary>
     Public Const MY_TOOL_COMMAND_COUNT As Integer = 1
 

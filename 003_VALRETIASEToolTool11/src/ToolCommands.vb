@@ -145,9 +145,8 @@ Friend Class ToolCommands
         ' Switched on so GetActivation checks each command ID.
         TestActivation = True
 
-        ' Upper bound must be MY_TOOL_COMMAND_COUNT - 1; index i reads language keys prefixed
-        ' Cmd{i+1}.
-        For i As Integer = 0 To 0
+        ' Index i reads language keys prefixed Cmd{i+1}.
+        For i As Integer = 0 To MY_TOOL_COMMAND_COUNT - 1
             Dim MyCmd As New CommandDefinition(i)
             ' For i = 0 this reads "Cmd1.cmdText"; each missing or bad key also shows a message
             ' box.
