@@ -747,9 +747,6 @@ Module TolTabelle
         Dim ErrorText As String
         ErrorText = VALRETIATool.ToolNls.GetNLString("MessageText.ConvertErrorDim")
 
-        Dim InfoString As New StringBuilder
-        Dim RowText As String
-
         Dim ThisDim As SolidEdgeFrameworkSupport_VALRETIA.Dimension = Nothing
 
         ' The dimension collection is indexed from 1.
@@ -1076,7 +1073,6 @@ Module TolTabelle
             Return Nothing
 
         Else
-            Dim VALRETIASourceDir As String = GetLanguageSource(My.Application.Info.DirectoryPath)
             ' The "ClsTab" texts for lang are loaded from the language source under the
             ' application folder. The instance is returned only when LastError is empty.
             Dim NewReturnValue As New VALRETIA.Framework.Text.NLS("ClsTab", lang, GetLanguageSource(My.Application.Info.DirectoryPath))

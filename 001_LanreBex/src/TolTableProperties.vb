@@ -745,8 +745,6 @@ Friend Class TolTableProperties
             _SecondLangNls = Nothing
             UpdateSecondLanguage = True
         Else
-            Dim directoryOfLanguageFiles As String = ToolBase.GetLanguageSource(My.Application.Info.DirectoryPath)
-
             'Language selection in preferences defined. Language file imported over nls-access file to retrieve tool specific translation
             _SecondLangNls = New NLS("ClsTab", lang, ToolBase.GetLanguageSource(My.Application.Info.DirectoryPath))
 

@@ -190,7 +190,6 @@ Module ModuleDrawSymbols
         Dim Right As Double
         Dim Bottom As Double
         textbox(0).Range(Left, Top, Right, Bottom)
-        Dim areas As Framework.Geometry.Area2D = New Framework.Geometry.Area2D(Left, Top, Right, Bottom)
 
         Width = Right - Left
 
@@ -221,40 +220,39 @@ Module ModuleDrawSymbols
         TextPoint(0).Style.LinearColor = RGB(255, 255, 255)
         oThisGroup.AddToGroup(1, TextPoint)
 
-        Dim Symbol1 As SurfFinishSymb = ThisSymbol
         TextSymbol(0) = SymbolText.AddByTerminator(TextPoint(0), Start.x, Start.y)
         TextSymbol(0).Leader = False
         ' Types
-        TextSymbol(0).SurfaceFinishSymbol = Symbol1.SurfaceFinishSymbol
+        TextSymbol(0).SurfaceFinishSymbol = ThisSymbol.SurfaceFinishSymbol
         ' Sampling length abhängig vom Typ lesen
-        If Symbol1.SamplingLength = "" Then
+        If ThisSymbol.SamplingLength = "" Then
             ' With no sampling length only the cutoff is written.
-            If Symbol1.RoughnessWidthCutOff <> "" Then
-                TextSymbol(0).RoughnessWidthCutOff = Symbol1.RoughnessWidthCutOff
+            If ThisSymbol.RoughnessWidthCutOff <> "" Then
+                TextSymbol(0).RoughnessWidthCutOff = ThisSymbol.RoughnessWidthCutOff
             End If
         Else
             ' A sampling length without a cutoff goes into Requirements. Only with both is it
             ' written as SamplingLength.
-            If Symbol1.RoughnessWidthCutOff = "" Then
-                TextSymbol(0).Requirements = Symbol1.SamplingLength
+            If ThisSymbol.RoughnessWidthCutOff = "" Then
+                TextSymbol(0).Requirements = ThisSymbol.SamplingLength
             Else
-                TextSymbol(0).SamplingLength = Symbol1.SamplingLength
-                TextSymbol(0).RoughnessWidthCutOff = Symbol1.RoughnessWidthCutOff
+                TextSymbol(0).SamplingLength = ThisSymbol.SamplingLength
+                TextSymbol(0).RoughnessWidthCutOff = ThisSymbol.RoughnessWidthCutOff
             End If
         End If
-        If Symbol1.ProductionMethod <> "" Then
-            TextSymbol(0).ProductionMethod = Symbol1.ProductionMethod
+        If ThisSymbol.ProductionMethod <> "" Then
+            TextSymbol(0).ProductionMethod = ThisSymbol.ProductionMethod
         End If
-        If Symbol1.MaximumRoughnessValue <> "" Then
-            TextSymbol(0).MaximumRoughnessValue = Symbol1.MaximumRoughnessValue
+        If ThisSymbol.MaximumRoughnessValue <> "" Then
+            TextSymbol(0).MaximumRoughnessValue = ThisSymbol.MaximumRoughnessValue
         End If
-        If Symbol1.MinimumRoughnessValue <> "" Then
-            TextSymbol(0).MinimumRoughnessValue = Symbol1.MinimumRoughnessValue
+        If ThisSymbol.MinimumRoughnessValue <> "" Then
+            TextSymbol(0).MinimumRoughnessValue = ThisSymbol.MinimumRoughnessValue
         End If
-        If Symbol1.MachiningAllowance <> "" Then
-            TextSymbol(0).MachiningAllowance = Symbol1.MachiningAllowance
+        If ThisSymbol.MachiningAllowance <> "" Then
+            TextSymbol(0).MachiningAllowance = ThisSymbol.MachiningAllowance
         End If
-        TextSymbol(0).SurfaceLaySymbol = Symbol1.SurfaceLaySymbol
+        TextSymbol(0).SurfaceLaySymbol = ThisSymbol.SurfaceLaySymbol
 
         TextSymbol(0).Style.Font = VALRETIATool.ToolOptions.GlobalConfig.Font
         TextSymbol(0).Style.Height = VALRETIATool.ToolOptions.GlobalConfig.TextSize
@@ -265,12 +263,10 @@ Module ModuleDrawSymbols
         Dim Right As Double
         Dim Bottom As Double
         TextSymbol(0).Range(Left, Top, Right, Bottom)
-        Dim areas As Framework.Geometry.Area2D = New Framework.Geometry.Area2D(Left, Top, Right, Bottom)
         ' Measured before the terminator is moved; the caller advances x by this width.
         Width = Right - Left
         DeltaX = Start.x - Left
         TextPoint(0).Move(Start.x, Start.y, Start.x + DeltaX, Start.y)
-        Symbol1 = Nothing
         ReleaseCOM(TextPoints)
         ReleaseCOM(SymbolText)
 

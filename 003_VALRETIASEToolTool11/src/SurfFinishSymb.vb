@@ -200,12 +200,10 @@ Public Class SurfFinishSymb
     End Function
 
     Public Sub ReadValues(ByVal SESymbol As SolidEdgeFrameworkSupport_VALRETIA.SurfaceFinishSymbol)
-        Dim oSymbol As SolidEdgeFrameworkSupport_VALRETIA.SurfaceFinishSymbol
         Dim SymbolDefinition As String = ""
 
-        oSymbol = SESymbol
         Try
-            With oSymbol
+            With SESymbol
                 _SurfaceFinishSymbol = .SurfaceFinishSymbol
                 _SurfaceLaySymbol = .SurfaceLaySymbol
                 ' A Nothing value from the sheet leaves the field at its previous content, which
@@ -242,7 +240,7 @@ Public Class SurfFinishSymb
                             _MinimumRoughnessValue = String.Empty Then
                             If SymbolDefinition.Trim.Length = 1 Then
                                 Dim temp As Char
-                                temp = oSymbol.Requirements.Trim.Substring(0, 1)
+                                temp = SESymbol.Requirements.Trim.Substring(0, 1)
                                 If Char.IsLower(temp) And Char.IsLetter(temp) Then
                                     _PlaceholderKey = temp.ToString()
                                     _isPlaceholder = True
@@ -278,8 +276,6 @@ Public Class SurfFinishSymb
         Catch ex As Exception
 
         End Try
-        ' Only the local reference is dropped; releasing the COM object is left to the caller.
-        oSymbol = Nothing
     End Sub
 
     ''' <summary>
@@ -293,7 +289,6 @@ Public Class SurfFinishSymb
         Dim symbid As Integer
         _MaximumRoughnessValue = ""
         _MinimumRoughnessValue = ""
-        _MachiningAllowance = ""
         _MachiningAllowance = ""
         _RoughnessWidthCutOff = ""
         _ProductionMethod = ""

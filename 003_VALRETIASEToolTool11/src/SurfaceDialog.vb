@@ -43,9 +43,7 @@ Friend Class SurfaceDialog
             ' Only draft documents get a data context. For other document types
             ' UcSurface1.DataContext stays unset.
             SheetSurf = CType(SEApplication.ActiveDocument, SolidEdgeDraft_VALRETIA.DraftDocument).ActiveSheet
-            Dim ucontext As LocalWPFOptions
-            ucontext = New LocalWPFOptions(ToolOptions.GlobalConfig, ToolNls, SheetSurf)
-            UcSurface1.DataContext = ucontext
+            UcSurface1.DataContext = New LocalWPFOptions(ToolOptions.GlobalConfig, ToolNls, SheetSurf)
         End If
 
         ReleaseCOM(SheetSurf)
@@ -116,9 +114,6 @@ Friend Class SurfaceDialog
     ''' &amp; vbCr &amp; "b".
     ''' </summary>
     Private Function GetStartSymbol()
-
-        Dim ucontext As LocalWPFOptions
-        ucontext = CType(UcSurface1.DataContext, LocalWPFOptions)
 
         _symbol = New SurfFinishSymb
 

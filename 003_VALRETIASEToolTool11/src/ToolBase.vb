@@ -363,7 +363,7 @@ Module ToolBase
             ' property yields 0.
             GetSEObjectCOMType = CType(SEObject.GetType().InvokeMember("Type", BindingFlags.GetProperty, Nothing, SEObject, Nothing), Integer)
         Catch ex As Exception
-            Return CType(0, Integer)
+            Return 0
         End Try
     End Function
 

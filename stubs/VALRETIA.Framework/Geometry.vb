@@ -1,5 +1,5 @@
-' Stand-in for the maker's geometry types VALRETIA.Framework.Geometry.Point2D and Area2D, which
-' can't be had. Only the members that the parts call.
+' Stand-in for the maker's geometry type VALRETIA.Framework.Geometry.Point2D, which can't be had.
+' Only the members that the parts call.
 
 Namespace VALRETIA.Framework.Geometry
 
@@ -14,21 +14,6 @@ Namespace VALRETIA.Framework.Geometry
         Public Sub New(ByVal other As Point2D)
             x = other.x
             y = other.y
-        End Sub
-    End Class
-
-    ''' <summary>A rectangle given by its edges, as a range call returns them.</summary>
-    Public Class Area2D
-        Public Left As Double
-        Public Top As Double
-        Public Right As Double
-        Public Bottom As Double
-
-        Public Sub New(ByVal left As Double, ByVal top As Double, ByVal right As Double, ByVal bottom As Double)
-            Me.Left = left
-            Me.Top = top
-            Me.Right = right
-            Me.Bottom = bottom
         End Sub
     End Class
 
