@@ -823,8 +823,8 @@ Module TolTabelle
         Dim OffsetY As Double
 
         If TabAttributes.TablePreferences.AutoAlign Then
-            ' Auto position the table; get the location from the AutoDoc Method.
-            AutoDoc.GetAutoDockPosition(ThisSheet, TabAttributes, OffsetX, OffsetY, SETable(DimCount), SETable.Width)
+            ' Auto position the table; get the location from the AutoDock Method.
+            AutoDock.GetAutoDockPosition(ThisSheet, TabAttributes, OffsetX, OffsetY, SETable(DimCount), SETable.Width)
 
         Else
 

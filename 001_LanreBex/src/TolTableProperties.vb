@@ -225,16 +225,16 @@ Friend Class TolTableProperties
                 ' "ClsTab_lan_fr.txt" gives "fr".
                 Dim directoryOfLanguageFiles As String = ToolBase.GetLanguageSource(My.Application.Info.DirectoryPath)
                 Dim di As DirectoryInfo = New DirectoryInfo(directoryOfLanguageFiles)
-                Dim deviceVarPrefix As String = "ClsTab_lan_"
-                Dim filter As String = deviceVarPrefix & "*" & ".txt"
-                Dim directoryArray() As FileInfo = di.GetFiles(filter, SearchOption.TopDirectoryOnly)
+                Dim languageFilePrefix As String = "ClsTab_lan_"
+                Dim filter As String = languageFilePrefix & "*" & ".txt"
+                Dim languageFiles() As FileInfo = di.GetFiles(filter, SearchOption.TopDirectoryOnly)
                 Dim langModeAllowedWithoutDM As Boolean = False
-                For Each langFile As FileInfo In directoryArray
+                For Each langFile As FileInfo In languageFiles
                     ' The primary language file is left out by a case-insensitive substring test
                     ' on "_lan_" plus the primary language. With primary "en", this also drops a
                     ' file named "ClsTab_lan_eng.txt".
                     If Not langFile.Name.ToLower.Contains("_lan_" & _TablePreferences.PrimaryLanguage.ToLower) Then
-                        Dim strCopy As String = langFile.Name.Replace(deviceVarPrefix, "")
+                        Dim strCopy As String = langFile.Name.Replace(languageFilePrefix, "")
                         strCopy = strCopy.Replace(".txt", "")
                         LangList.Add(strCopy)
                         If _TablePreferences.SecondLanguageRow = strCopy Then

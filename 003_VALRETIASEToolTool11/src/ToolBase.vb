@@ -169,11 +169,11 @@ Module ToolBase
     ''' </summary>
     Public Function GetWindowRectangle(ByVal WinHandle As Integer) As System.Drawing.Rectangle
         Dim newRectangle As RECT
-        Dim FormtoAbout As Integer
+        Dim Result As Integer
 
-        FormtoAbout = GetWindowRect(WinHandle, newRectangle)
+        Result = GetWindowRect(WinHandle, newRectangle)
 
-        If FormtoAbout = 0 Then
+        If Result = 0 Then
             GetWindowRectangle = Nothing
         Else
             GetWindowRectangle = New System.Drawing.Rectangle(newRectangle.Left, newRectangle.Top, newRectangle.Right - newRectangle.Left, newRectangle.Bottom - newRectangle.Top)

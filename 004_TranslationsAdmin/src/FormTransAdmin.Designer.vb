@@ -180,7 +180,7 @@ Partial Class FormTransAdmin
         'ContextMenuLang
         '
         Me.ContextMenuLang.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MenuAddLang, Me.MenuDeleteLang})
-        Me.ContextMenuLang.Name = "ContextMenuCat"
+        Me.ContextMenuLang.Name = "ContextMenuLang"
         resources.ApplyResources(Me.ContextMenuLang, "ContextMenuLang")
         '
         'MenuAddLang
@@ -275,7 +275,7 @@ Partial Class FormTransAdmin
         'ContextMenuKey
         '
         Me.ContextMenuKey.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MenuAddKey, Me.MenuEditKey, Me.MenuDeleteKey, Me.MenuDeleteKeyLang})
-        Me.ContextMenuKey.Name = "ContextMenuCat"
+        Me.ContextMenuKey.Name = "ContextMenuKey"
         resources.ApplyResources(Me.ContextMenuKey, "ContextMenuKey")
         '
         'MenuAddKey

@@ -41,7 +41,7 @@ Public Class FormTransAdmin
     Private Const REG_VAL_STD_CULTURE As String = "DefaultCulture"
 
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub FormTransAdmin_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' Must run first. It sets Culture for the NLS texts below and SE_Version, which selects
         ' the registry key read by GetToolsGlobalPath.
         GetLanguageAndVersion()
@@ -296,7 +296,7 @@ Public Class FormTransAdmin
         End If
     End Sub
 
-    Private Sub Button4_Click(sender As Object, e As EventArgs) Handles BtnSave.Click
+    Private Sub BtnSave_Click(sender As Object, e As EventArgs) Handles BtnSave.Click
         Translations.SaveToXMLFile(True)
     End Sub
 
@@ -342,10 +342,7 @@ Public Class FormTransAdmin
         End If
     End Sub
 
-    ''' <summary>
-    ''' Attached to LangKeyList.
-    ''' </summary>
-    Private Sub TranslationList_CellRightClick(sender As Object, e As BrightIdeasSoftware.CellRightClickEventArgs) Handles LangKeyList.CellRightClick
+    Private Sub LangKeyList_CellRightClick(sender As Object, e As BrightIdeasSoftware.CellRightClickEventArgs) Handles LangKeyList.CellRightClick
         e.MenuStrip = DecideRightClickMenu(e.Model, e.Column)
     End Sub
 

@@ -14,7 +14,7 @@ Public Class NewValuesForm
 
 
 
-    Private Sub NewValuesForm_Load_1(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub NewValuesForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
     End Sub
 
@@ -54,7 +54,7 @@ Public Class NewValuesForm
 
     End Sub
 
-    Private Sub NewValuesForm_Validated(sender As Object, e As EventArgs) Handles TBoxValue1.Validated
+    Private Sub TBoxValue1_Validated(sender As Object, e As EventArgs) Handles TBoxValue1.Validated
         ErrorProvider1.SetError(TBoxValue1, "")
     End Sub
 End Class

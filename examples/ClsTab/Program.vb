@@ -1,5 +1,5 @@
 ' The ClsTab tool on the Solid Edge stand-in: the host's part (application, draft with toleranced
-' and class dimensions, global preferences, the tool's start), then the table jobs as the absent
+' and class dimensions, global preferences, the tool's start), then the table functions as the absent
 ' dialog calls them: draw, refresh, delete, each followed by the table read back from the sheet.
 ' Arguments change the settings: a corner (TopLeft, TopRight, BottomLeft, BottomRight), a table
 ' form (Tolerances, Limits, TolerancesLimits, ToleranceUpperLower, UpperLower), a filter

@@ -1,4 +1,4 @@
-''' <summary>The message boxes that a tested job shows, closed by the test itself.</summary>
+''' <summary>The message boxes that the tested code shows, closed by the test itself.</summary>
 Friend Module MessageBoxes
     ''' <summary>Runs Action and closes each message box that it shows; returns how many it showed.</summary>
     Friend Function ClosingMessageBoxes(ByVal Action As Action) As Integer

@@ -5,7 +5,7 @@
 ''' right edge without spanning the frame, in the frame's lower half. Without background lines the
 ''' sheet's edges less the bottom right offsets are used.
 ''' </summary>
-Module AutoDoc
+Module AutoDock
 
     Public Sub GetAutoDockPosition(ByVal ThisSheet As SolidEdgeDraft_VALRETIA.Sheet, ByVal TabAttributes As TolTableProperties,
                                    ByRef OffsetX As Double, ByRef OffsetY As Double, ByVal TableHeight As Double, ByVal TableWidth As Double)
