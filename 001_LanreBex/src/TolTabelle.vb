@@ -1,6 +1,5 @@
 Imports System
 Imports System.Collections.Generic
-Imports System.Text
 Imports LanreBex.TolTabelle
 Imports System.Windows.Forms
 Imports VALRETIA.Framework.Text
